@@ -58,12 +58,14 @@ Public Class ChangeAndRestoreTests
     <Fact>
     Public Sub RestoreWithoutABackupChangesNothing()
         Dim form = Open()
+        Dim running = StartExplorer()
         File.Delete("\explorer_backup_w7sbc.exe")
         Dim files = Directory.GetFiles(Folder)
         Dim explorer = File.ReadAllBytes("\explorer.exe")
         Assert.Null(ClickRestore(form))
         Assert.Equal(files, Directory.GetFiles(Folder))
         Assert.Equal(explorer, File.ReadAllBytes("\explorer.exe"))
+        Assert.False(running.HasExited)
     End Sub
 
 End Class

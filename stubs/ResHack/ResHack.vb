@@ -82,7 +82,7 @@ Public Module ResHack
 
     ' Offsets of the PE headers that locate the resources and the sections.
     Private Class PeHeaders
-        Public Coff, Optional_, Directories, DirectoryCount, Sections, SectionCount, ResourceSection As Integer
+        Public Coff, OptionalHeader, Directories, DirectoryCount, Sections, SectionCount, ResourceSection As Integer
     End Class
 
     Private Function Headers(ByVal image As Byte()) As PeHeaders
@@ -90,10 +90,10 @@ Public Module ResHack
         h.Coff = BitConverter.ToInt32(image, &H3C) + 4
         If image(0) <> AscW("M"c) OrElse image(1) <> AscW("Z"c) OrElse BitConverter.ToInt32(image, h.Coff - 4) <> &H4550 Then Throw New InvalidDataException("not a PE file")
         h.SectionCount = BitConverter.ToUInt16(image, h.Coff + 2)
-        h.Optional_ = h.Coff + 20
-        h.Sections = h.Optional_ + BitConverter.ToUInt16(image, h.Coff + 16)
-        Dim pe32Plus = BitConverter.ToUInt16(image, h.Optional_) = &H20B
-        h.Directories = h.Optional_ + If(pe32Plus, 112, 96)
+        h.OptionalHeader = h.Coff + 20
+        h.Sections = h.OptionalHeader + BitConverter.ToUInt16(image, h.Coff + 16)
+        Dim pe32Plus = BitConverter.ToUInt16(image, h.OptionalHeader) = &H20B
+        h.Directories = h.OptionalHeader + If(pe32Plus, 112, 96)
         h.DirectoryCount = BitConverter.ToInt32(image, h.Directories - 4)
         h.ResourceSection = SectionOf(image, h, BitConverter.ToInt32(image, h.Directories + 8 * 2))
         If h.ResourceSection < 0 Then Throw New InvalidDataException("no resource section")
@@ -215,7 +215,7 @@ Public Module ResHack
         Dim s = h.ResourceSection
         Dim va = BitConverter.ToInt32(image, s + 12), virtualSize = BitConverter.ToInt32(image, s + 8)
         Dim rawSize = BitConverter.ToInt32(image, s + 16), rawStart = BitConverter.ToInt32(image, s + 20)
-        Dim sectionAlignment = BitConverter.ToInt32(image, h.Optional_ + 32), fileAlignment = BitConverter.ToInt32(image, h.Optional_ + 36)
+        Dim sectionAlignment = BitConverter.ToInt32(image, h.OptionalHeader + 32), fileAlignment = BitConverter.ToInt32(image, h.OptionalHeader + 36)
         Dim section = BuildSection(root, va)
         Dim newRawSize = Align(section.Length, fileAlignment)
         Dim rawDelta = newRawSize - rawSize
@@ -238,8 +238,8 @@ Public Module ResHack
         Shift(result, h.Coff + 8, rawStart, rawDelta)
         Put(result, h.Directories + 8 * 2, va)
         Put(result, h.Directories + 8 * 2 + 4, section.Length)
-        Put(result, h.Optional_ + 8, BitConverter.ToInt32(image, h.Optional_ + 8) + rawDelta)
-        Put(result, h.Optional_ + 56, BitConverter.ToInt32(image, h.Optional_ + 56) + virtualDelta)
+        Put(result, h.OptionalHeader + 8, BitConverter.ToInt32(image, h.OptionalHeader + 8) + rawDelta)
+        Put(result, h.OptionalHeader + 56, BitConverter.ToInt32(image, h.OptionalHeader + 56) + virtualDelta)
         Return result
     End Function
 
