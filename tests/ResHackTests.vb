@@ -25,7 +25,7 @@ Public Class ResHackTests
     End Sub
 
     <Fact>
-    Public Sub MissingFilesAndResourcesEndWithAMessageAndNoOutput()
+    Public Sub MissingOrWrongInputsEndWithAMessageAndNoOutput()
         Dim errors As New StringWriter
         Console.SetError(errors)
         Try
