@@ -74,8 +74,9 @@ Public Module ResHack
         Dim root = ReadResources(image, pe)
         Dim name = Child(Child(root, RT_BITMAP, True), id, True)
         If name.Children.Count = 0 Then name.Children.Add(New Node With {.Key = 0, .Children = Nothing})
+        Dim dib = bmp.Skip(BitmapFileHeaderSize).ToArray()
         For Each language In name.Children
-            language.Data = bmp.Skip(BitmapFileHeaderSize).ToArray()
+            language.Data = dib
         Next
         File.WriteAllBytes(destination, ReplaceSection(image, pe, root))
     End Sub
