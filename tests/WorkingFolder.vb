@@ -45,8 +45,10 @@ Public MustInherit Class WorkingFolder
     Protected Function StartExplorer() As Process
         Dim program = Path.Combine(Folder, "processes", "explorer.exe")
         Directory.CreateDirectory(Path.GetDirectoryName(program))
-        If Not File.Exists(program) Then File.Copy("/bin/sleep", program)
-        Run("chmod", "+x", program)
+        If Not File.Exists(program) Then
+            File.Copy("/bin/sleep", program)
+            Run("chmod", "+x", program)
+        End If
         started.Add(Process.Start(New ProcessStartInfo(program, "60") With {.UseShellExecute = False}))
         Return started.Last()
     End Function
