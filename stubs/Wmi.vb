@@ -11,19 +11,22 @@ Module Wmi
     Class WmiService
         Function ExecQuery(ByVal query As String) As Object
             If Not query.Equals("Select * from win32_Process", StringComparison.OrdinalIgnoreCase) Then Throw New NotSupportedException(query)
-            Return Process.GetProcesses().Select(Function(p) New Win32Process With {.Process = p}).ToList()
+            Dim processes As New List(Of Win32Process)
+            For Each p In Process.GetProcesses()
+                ' Mono names a process after its file less the extension, which Windows shows. A
+                ' process that has ended since the list was taken has no name and is left out.
+                Try
+                    processes.Add(New Win32Process With {.Process = p, .Name = p.ProcessName & ".exe"})
+                Catch ex As InvalidOperationException
+                End Try
+            Next
+            Return processes
         End Function
     End Class
 
     Class Win32Process
         Friend Process As Process
-
-        ' Mono names a process after its file less the extension, which Windows shows.
-        ReadOnly Property Name As String
-            Get
-                Return Process.ProcessName & ".exe"
-            End Get
-        End Property
+        Public Name As String
 
         Sub Terminate()
             Process.Kill()
