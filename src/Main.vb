@@ -16,7 +16,7 @@ Public Class Main
     End Function
 
     Function RenameExplorer()
-        Shell("cmd.exe /c takeown /f """ & windir & "\explorer.exe"" && icacls """ & windir & "\explorer.exe"" /grant administrators:F")
+        Shell("cmd.exe /c takeown /f """ & windir & "\explorer.exe"" && icacls """ & windir & "\explorer.exe"" /grant administrators:F", Wait:=True)
         Rename(windir & "\explorer.exe", windir & "\explorer.old")
     End Function
 
@@ -33,7 +33,7 @@ Public Class Main
     End Function
 
     Function GetCurrentOrb()
-        Shell("r.exe -extract " & windir & "\explorer.exe, " & windir & "\temp.bmp, Bitmap, 6801,")
+        Shell("r.exe -extract " & windir & "\explorer.exe, " & windir & "\temp.bmp, Bitmap, 6801,", Wait:=True)
         Sleep(200)
         ' Image.FromFile keeps temp.bmp open while the image is shown, so it is deleted only when
         ' the form closes.
@@ -62,18 +62,18 @@ Public Class Main
     Private Sub OpenOrbDialog_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenOrbDialog.FileOk
         FileCopy(OpenOrbDialog.FileName, "r.bmp")
         CurrentOrbPreview.Image = Image.FromFile(OpenOrbDialog.FileName)
-        ' The shell file is renamed aside so a new explorer.exe can be written in its place. Shell
-        ' returns without waiting, so the Sleep calls are the only gap between steps.
+        ' The shell file is renamed aside so a new explorer.exe can be written in its place. Each
+        ' Shell call waits for its command to finish before the next step.
         RenameExplorer()
         Sleep(100)
         ' The first write reads explorer.old, the renamed original, and creates a new
         ' explorer.exe. The two later writes read and write that new file, so this one must run
         ' first. The same r.bmp goes into bitmap IDs 6801, 6805 and 6809.
-        Shell("r.exe -addoverwrite " & windir & "\explorer.old," & windir & "\explorer.exe, r.bmp, Bitmap, 6801,")
+        Shell("r.exe -addoverwrite " & windir & "\explorer.old," & windir & "\explorer.exe, r.bmp, Bitmap, 6801,", Wait:=True)
         Sleep(200)
-        Shell("r.exe -addoverwrite " & windir & "\explorer.exe," & windir & "\explorer.exe, r.bmp, Bitmap, 6805,")
+        Shell("r.exe -addoverwrite " & windir & "\explorer.exe," & windir & "\explorer.exe, r.bmp, Bitmap, 6805,", Wait:=True)
         Sleep(200)
-        Shell("r.exe -addoverwrite " & windir & "\explorer.exe," & windir & "\explorer.exe, r.bmp, Bitmap, 6809,")
+        Shell("r.exe -addoverwrite " & windir & "\explorer.exe," & windir & "\explorer.exe, r.bmp, Bitmap, 6809,", Wait:=True)
         Sleep(100)
         DeleteTempFiles()
         RestartExplorer()

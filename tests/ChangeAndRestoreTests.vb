@@ -1,11 +1,16 @@
 Public Class ChangeAndRestoreTests
     Inherits WorkingFolder
 
-    ' Picks the bitmap in the dialog as a user would, and waits for the r.exe runs it starts.
+    ' Picks the bitmap in the dialog as a user would.
     Private Shared Sub Change(ByVal form As Main, ByVal bitmap As String)
         form.OpenOrbDialog.FileName = bitmap
         Raise(form.OpenOrbDialog, "FileOk", New CancelEventArgs)
-        WaitForResourceHacker()
+    End Sub
+
+    ' Makes r.exe, which the program unpacked, a Resource Hacker that takes half a second for each
+    ' command, as on a slow or busy machine.
+    Private Shared Sub SlowResourceHacker()
+        File.WriteAllText("r.exe", "#!/bin/sh" & vbLf & "sleep 0.5" & vbLf & "exec mono '" & Path.Combine(Stubs, "ResHack/bin/ResHack.exe") & "' ""$@""" & vbLf)
     End Sub
 
     ' Clicks Restore, closing the message box that it shows; returns the values the box holds, or
@@ -53,6 +58,20 @@ Public Class ChangeAndRestoreTests
         AssertSamePixels(Path.Combine(Stubs, "orb.bmp"), form.CurrentOrbPreview.Image)
         Assert.False(File.Exists("\explorer.old"))
         Assert.True(explorer.WaitForExit(5000))
+    End Sub
+
+    <Fact>
+    Public Sub ChangeAndRestoreWaitForASlowResourceHacker()
+        Dim form = Open()
+        SlowResourceHacker()
+        Dim bitmap = NewOrb()
+        Change(form, bitmap)
+        For Each id In {6801, 6805, 6809}
+            Assert.Equal(File.ReadAllBytes(bitmap), ExplorerBitmap(id))
+        Next
+        File.Delete("\temp.bmp")
+        Assert.Contains("Explorer backup restored!", ClickRestore(form))
+        AssertSamePixels(Path.Combine(Stubs, "orb.bmp"), form.CurrentOrbPreview.Image)
     End Sub
 
     <Fact>

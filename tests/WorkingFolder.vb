@@ -68,14 +68,6 @@ Public MustInherit Class WorkingFolder
         target.GetType().GetMethod("On" & name, BindingFlags.NonPublic Or BindingFlags.Instance, Nothing, {args.GetType()}, Nothing).Invoke(target, {args})
     End Sub
 
-    ' Main.vb starts r.exe without waiting for it.
-    Protected Shared Sub WaitForResourceHacker()
-        Dim watch = Stopwatch.StartNew()
-        While Process.GetProcessesByName("r").Length > 0 AndAlso watch.ElapsedMilliseconds < 10000
-            Threading.Thread.Sleep(50)
-        End While
-    End Sub
-
     ' Bitmap id of \explorer.exe, as the Resource Hacker stand-in writes it out.
     Protected Function ExplorerBitmap(ByVal id As Integer) As Byte()
         Assert.Equal(0, ResHack.ResHack.Main({"-extract", "\explorer.exe,", "read.bmp,", "Bitmap,", id & ","}))
