@@ -33,10 +33,11 @@ Public Class Main
     End Function
 
     Function GetCurrentOrb()
+        If CurrentOrbPreview.Image IsNot Nothing Then CurrentOrbPreview.Image.Dispose()
         Shell("r.exe -extract " & windir & "\explorer.exe, " & windir & "\temp.bmp, Bitmap, 6801,", Wait:=True)
         Sleep(200)
-        ' Image.FromFile keeps temp.bmp open while the image is shown, so it is deleted only when
-        ' the form closes.
+        ' Image.FromFile keeps temp.bmp open while the image is shown, so the shown image is disposed
+        ' before each extract and when the form closes.
         CurrentOrbPreview.Image = Image.FromFile(windir & "\temp.bmp")
         DeleteTempFiles()
     End Function
@@ -55,12 +56,14 @@ Public Class Main
 
     Private Sub Main_FormClosed(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles MyBase.FormClosed
         On Error Resume Next
+        CurrentOrbPreview.Image.Dispose()
         My.Computer.FileSystem.DeleteFile(windir & "\temp.bmp")
         My.Computer.FileSystem.DeleteFile("r.exe")
     End Sub
 
     Private Sub OpenOrbDialog_FileOk(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles OpenOrbDialog.FileOk
         FileCopy(OpenOrbDialog.FileName, "r.bmp")
+        If CurrentOrbPreview.Image IsNot Nothing Then CurrentOrbPreview.Image.Dispose()
         CurrentOrbPreview.Image = Image.FromFile(OpenOrbDialog.FileName)
         ' The shell file is renamed aside so a new explorer.exe can be written in its place. Each
         ' Shell call waits for its command to finish before the next step.
