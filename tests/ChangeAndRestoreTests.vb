@@ -31,9 +31,10 @@ Public Class ChangeAndRestoreTests
         Return shown
     End Function
 
-    <Fact>
-    Public Sub ChangeWritesThePickedBitmapIntoExplorerAndEndsExplorer()
+    <Theory, InlineData(False), InlineData(True)>
+    Public Sub ChangeWritesThePickedBitmapIntoExplorerAndEndsExplorer(ByVal slow As Boolean)
         Dim form = Open()
+        If slow Then SlowResourceHacker()
         Dim explorer = StartExplorer()
         Dim bitmap = NewOrb()
         Change(form, bitmap)
@@ -46,9 +47,10 @@ Public Class ChangeAndRestoreTests
         Assert.True(explorer.WaitForExit(5000))
     End Sub
 
-    <Fact>
-    Public Sub RestorePutsTheBackupBackShowsItsOrbAndEndsExplorer()
+    <Theory, InlineData(False), InlineData(True)>
+    Public Sub RestorePutsTheBackupBackShowsItsOrbAndEndsExplorer(ByVal slow As Boolean)
         Dim form = Open()
+        If slow Then SlowResourceHacker()
         StartExplorer()
         Change(form, NewOrb())
         Dim explorer = StartExplorer()
@@ -58,20 +60,6 @@ Public Class ChangeAndRestoreTests
         AssertSamePixels(Path.Combine(Stubs, "orb.bmp"), form.CurrentOrbPreview.Image)
         Assert.False(File.Exists("\explorer.old"))
         Assert.True(explorer.WaitForExit(5000))
-    End Sub
-
-    <Fact>
-    Public Sub ChangeAndRestoreWaitForASlowResourceHacker()
-        Dim form = Open()
-        SlowResourceHacker()
-        Dim bitmap = NewOrb()
-        Change(form, bitmap)
-        For Each id In {6801, 6805, 6809}
-            Assert.Equal(File.ReadAllBytes(bitmap), ExplorerBitmap(id))
-        Next
-        File.Delete("\temp.bmp")
-        Assert.Contains("Explorer backup restored!", ClickRestore(form))
-        AssertSamePixels(Path.Combine(Stubs, "orb.bmp"), form.CurrentOrbPreview.Image)
     End Sub
 
     <Fact>
