@@ -1,4 +1,3 @@
-Imports System.Runtime.InteropServices
 Public Class Main
 
     Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
